@@ -1,5 +1,5 @@
 Namespace DefenderTray
-Module ElevationHelper
+Public Module ElevationHelper
 
     ''' <summary>
     ''' Needs shell execute for the runas verb. A refused prompt throws Win32Exception and this

@@ -4,7 +4,7 @@ Module NativeMethods
     Private Class HiddenWindow
         Inherits System.Windows.Forms.NativeWindow
         Public Sub New()
-            Call CreateHandle(New System.Windows.Forms.CreateParams)
+            Call CreateHandle(New System.Windows.Forms.CreateParams With {.Caption = ""})
         End Sub
     End Class
 
@@ -47,14 +47,14 @@ Module NativeMethods
 
     Public Sub OpenCdDoor()
         Dim command As String = "Set CDAudio Door Open"
-        ' No reply buffer is passed and the MCI result code is ignored, so a missing drive fails
-        ' silently.
-        Call mciSendStringA(command, Nothing, 0, 0)
+        ' An empty reply buffer is passed and the MCI result code is ignored, so a missing drive
+        ' fails silently.
+        Call mciSendStringA(command, "", 0, 0)
     End Sub
 
     Public Sub CloseCdDoor()
         Dim command As String = "Set CDAudio Door Closed"
-        Call mciSendStringA(command, Nothing, 0, 0)
+        Call mciSendStringA(command, "", 0, 0)
     End Sub
 
 

@@ -24,7 +24,7 @@ Module TrayManager
         ' NotifyIcon rejects tooltip text over 63 characters, so a long company name makes this
         ' throw.
         Notifier.Text = "Windows Defender Status Manager - " + My.Application.Info.CompanyName
-        Notifier.Icon = MyClsIcon.ImageToIcon(DefenderIcons.WinDefender32)
+        Notifier.Icon = MyClsIcon.ImageToIcon(My.Resources.WinDefender32)
         ' Each call adds another handler, so InitializeTray must run only once.
         AddHandler Notifier.DoubleClick, AddressOf Notifier_DoubleClick
         ' Set last so the icon appears with menu, tooltip and image already in place.

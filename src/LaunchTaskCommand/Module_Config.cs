@@ -112,15 +112,15 @@ namespace LaunchTaskCommand
         static extern int mciSendString([MarshalAs(UnmanagedType.VBByRefStr)] ref string lpstrCommand, [MarshalAs(UnmanagedType.VBByRefStr)] ref string lpstrReturnString, int uReturnLength, int hwndCallback);
         public static void OpenCDDoor()
         {
-            // No return text is requested (length 0), so the null buffer is never written.
-            string INTReturn = null;
+            // No return text is requested (length 0), so the empty buffer is never written.
+            string INTReturn = "";
             string ss = "Set CDAudio Door Open";
             mciSendString(ref ss, ref INTReturn, 0, 0);
         }
 
         public static void CloseCDDoor()
         {
-            string INTReturn = null;
+            string INTReturn = "";
             string ss = "Set CDAudio Door Closed";
             mciSendString(ref ss, ref INTReturn, 0, 0);
         }
@@ -170,7 +170,7 @@ namespace LaunchTaskCommand
         {
             public msgHandler()
             {
-                this.CreateHandle(new CreateParams());
+                this.CreateHandle(new CreateParams { Caption = "" });
             }
         }
     }

@@ -115,7 +115,7 @@ namespace LaunchTaskCommand
                 else if (Operators.CompareString(comLowerString, (EnumActionType.RemindText).ToString().ToLower(), false) == 0)
                 {
                     var fReminderPop = new frmReminderPopWindow(
-Conversions.ToInteger(comArg[1]));
+Conversions.ToInteger(comArg[1]), Module_Config.ReminderText, Module_Config.TurnoffTipSound ? "" : Module_Config.PlaySoundFile);
                     fReminderPop.Show();
                     Application.Run();
                 }
@@ -123,13 +123,13 @@ Conversions.ToInteger(comArg[1]));
                 {
                     // Without admin rights, the process relaunches itself elevated with the same
                     // two arguments. That new instance then reaches the CreateSystemPoint branch.
-                    if (Module_UAC.IsUACAdmin())
+                    if (DefenderTray.ElevationHelper.IsRunningAsAdministrator())
                     {
                         Module_Config.CreateSystemPoint(comArg[1]);
                     }
                     else
                     {
-                        Module_UAC.RestartElevateUAC(comArg[0], comArg[1]);
+                        DefenderTray.ElevationHelper.RelaunchElevated(comArg[0], comArg[1]);
                     }
 
                 }

@@ -4,21 +4,12 @@ Imports System.IO
 ' ReSharper disable CheckNamespace
 Namespace LaunchTaskCommand
 ' ReSharper restore CheckNamespace
-Public Class frmReminderPopWindow
+Partial Public Class frmReminderPopWindow
 
     Dim intReminderCountDownTime As Integer = 0
     Dim _strReminderTipText As String
     Dim _strReminderTipSoundFile As String
 
-
-    Sub New(CountDown As Integer, TipText As String, TipSoundFile As String)
-        InitializeComponent()
-        intReminderCountDownTime = CountDown
-        _strReminderTipText = TipText
-        _strReminderTipSoundFile = TipSoundFile
-        SetReminderDetail()
-
-    End Sub
 
     Private Sub SetReminderDetail()
         Dim workingArea As Rectangle = Screen.GetWorkingArea(Me)
@@ -37,31 +28,6 @@ Public Class frmReminderPopWindow
 
     End Sub
 
-
-    ''' <summary>
-    ''' Main runs a message loop with no main form, so closing this balloon is what ends the
-    ''' process.
-    ''' </summary>
-    Private Sub frmReminderPopWindow_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        Application.Exit()
-        Application.DoEvents()
-        End
-    End Sub
-
-    Private Sub TimerPlaySound_Tick(sender As Object, e As EventArgs) Handles TimerPlaySound.Tick
-        ' Play blocks until the sound ends, so the timer is paused while it plays and restarted
-        ' afterwards, repeating the sound about one second after each play.
-        TimerPlaySound.Enabled = False
-        Dim AlarmSound As String = _strReminderTipSoundFile
-        If AlarmSound <> "" AndAlso File.Exists(AlarmSound) Then
-            My.Computer.Audio.Play(AlarmSound, AudioPlayMode.WaitToComplete)
-        Else
-            ' A sound path that is set but missing on disk falls back to the built-in clock sound.
-            My.Computer.Audio.Play(DefenderTray.DefenderIcons.CLOCK_CH, AudioPlayMode.WaitToComplete)
-        End If
-
-        TimerPlaySound.Enabled = True
-    End Sub
 
 End Class
 End Namespace

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports DevComponents.DotNetBar
 
 Namespace LaunchTaskCommand
-Public Class frmReminderPopWindow
+Partial Public Class frmReminderPopWindow
     Inherits Balloon
 
     Private _CountDown As Integer = 0

@@ -2,25 +2,16 @@ Imports DevComponents.DotNetBar
 Imports W7MPCL
 
 Namespace LaunchTaskCommand
-Public Class frmShutdownPopWindow
+Partial Public Class frmShutdownPopWindow
     Inherits Balloon
     Dim strShutdownType As String
     Dim iSec As Integer
-    Sub New(ByVal ShutdownType As String, ByVal remainSec As Int16)
-        InitializeComponent()
-        strShutdownType = ShutdownType
-        iSec = remainSec
-
-
-        Initialise()
-    End Sub
-
     Private Sub Initialise()
         '将窗体显示在右下角
         Dim screenRectangle As System.Drawing.Rectangle = System.Windows.Forms.Screen.GetWorkingArea(Me)
         Me.Location = New System.Drawing.Point(screenRectangle.Right - Me.Width, screenRectangle.Bottom - Me.Height)
         ' Uses the title text before its first "-", trimmed: "Foo - Bar" gives "Foo - Shutdown".
-        Me.CaptionText = Trim(DefenderTray.AppInfo.AppInfo.Info.Title.ToString.Split("-"c)(0)) + " - Shutdown"
+        Me.CaptionText = Trim(My.Application.Info.Title.ToString.Split("-"c)(0)) + " - Shutdown"
         Me.AlertAnimation = eAlertAnimation.BottomToTop
         Me.TopMost = True
         Me.ForeColor = Color.White
@@ -64,20 +55,5 @@ Public Class frmShutdownPopWindow
     End Sub
 
 
-    Private Sub frmShutdownPopWindow_CloseButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.CloseButtonClick
-        ' Hiding leaves the timer running, so the action still fires at zero.
-        Hide()
-    End Sub
-
-    Private Sub lblKnown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblKnown.Click
-        Hide()
-    End Sub
-
-    Private Sub lblAbort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblAbort.Click
-        ' Ending the process stops the timer, which is how the countdown is cancelled.
-        Application.Exit()
-        Application.DoEvents()
-        End
-    End Sub
 End Class
 End Namespace

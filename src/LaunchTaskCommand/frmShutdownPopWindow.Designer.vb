@@ -20,6 +20,7 @@ Partial Class frmShutdownPopWindow
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
     Friend WithEvents lblKnown As System.Windows.Forms.Label
     Friend WithEvents lblAbort As System.Windows.Forms.Label
+    Friend WithEvents RefreshTimer As System.Windows.Forms.Timer
 
     '注意: 以下过程是 Windows 窗体设计器所必需的
     '可以使用 Windows 窗体设计器修改它。

@@ -4,7 +4,7 @@ Imports W7MPCL.PublicEnum
 
 
 Namespace LaunchTaskCommand
-Public Class frmShutdownPopWindow
+Partial Public Class frmShutdownPopWindow
     Inherits Balloon
 
     Private _ShutdownType As String
@@ -63,11 +63,11 @@ Public Class frmShutdownPopWindow
             ' Case-insensitive match against the enum names. An unknown type performs no action,
             ' but the process still exits.
             Select Case Me._ShutdownType.ToLower
-                Case EnumActionType.Shutdown.ToString.ToLower
+                Case EnumActionType.Shutdown.ToString.ToLower, EnumActionType.ExitWindows.ToString.ToLower
                     W7MPCL.Shutdown.ExitWindows(W7MPCL.Shutdown.RestartOptions.ShutDown, True)
                 Case EnumActionType.Restart.ToString.ToLower
                     W7MPCL.Shutdown.ExitWindows(W7MPCL.Shutdown.RestartOptions.Restart, True)
-                Case EnumActionType.LogOff.ToString.ToLower
+                Case EnumActionType.LogOff.ToString.ToLower, EnumActionType.SignOut.ToString.ToLower
                     W7MPCL.Shutdown.ExitWindows(W7MPCL.Shutdown.RestartOptions.LogOff, True)
                 Case EnumActionType.HybridShut.ToString.ToLower
                     W7MPCL.Shutdown.ExitWindows(W7MPCL.Shutdown.RestartOptions.HybridShut, True)
@@ -75,7 +75,13 @@ Public Class frmShutdownPopWindow
                     W7MPCL.Shutdown.ExitWindows(W7MPCL.Shutdown.RestartOptions.Suspend, True)
                 Case EnumActionType.Hibernate.ToString.ToLower
                     W7MPCL.Shutdown.ExitWindows(W7MPCL.Shutdown.RestartOptions.Hibernate, True)
-                Case EnumActionType.LockWorkStation.ToString.ToLower
+                Case EnumActionType.PowerOff.ToString.ToLower, EnumActionType.MorePoweroff.ToString.ToLower
+                    W7MPCL.Shutdown.ExitWindows(W7MPCL.Shutdown.RestartOptions.PowerOff, True)
+                Case EnumActionType.QuickShutdown.ToString.ToLower
+                    W7MPCL.Shutdown.ExitWindows(W7MPCL.Shutdown.RestartOptions.ForcedShutdown, True)
+                Case EnumActionType.QuickReboot.ToString.ToLower
+                    W7MPCL.Shutdown.ExitWindows(W7MPCL.Shutdown.RestartOptions.ForcedReboot, True)
+                Case EnumActionType.LockWorkStation.ToString.ToLower, EnumActionType.Lock.ToString.ToLower, EnumActionType.LockSys.ToString.ToLower
                     W7MPCL.Shutdown.LockSystem()
             End Select
 

@@ -1,0 +1,36 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace My.Resources
+
+    <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0"), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(), _
+     Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module Resources
+
+        Private resourceMan As Global.System.Resources.ResourceManager
+
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
+                    resourceMan = New Global.System.Resources.ResourceManager("Resources", GetType(Resources).Assembly)
+                End If
+                Return resourceMan
+            End Get
+        End Property
+
+        Friend ReadOnly Property CLOCK_CH() As Global.System.IO.UnmanagedMemoryStream
+            Get
+                Return ResourceManager.GetStream("CLOCK_CH")
+            End Get
+        End Property
+
+        Friend ReadOnly Property WinDefender32() As Global.System.Drawing.Bitmap
+            Get
+                Return CType(ResourceManager.GetObject("WinDefender32"), Global.System.Drawing.Bitmap)
+            End Get
+        End Property
+    End Module
+End Namespace
