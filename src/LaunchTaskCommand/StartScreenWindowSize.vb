@@ -1,6 +1,6 @@
 Namespace LaunchTaskCommand
 Public Class StartScreenWindowSize
-    Private Declare Auto Function FindWindow Lib "user32.dll" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    Private Declare Auto Function FindWindow Lib "user32.dll" (ByVal lpClassName As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpWindowName As String) As IntPtr
     Private Declare Function MoveWindow Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal x As Integer, ByVal y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal bRepaint As Boolean) As Boolean
     Public Shared Function SetStartScreenWindowSize(ByVal NewWidth As Integer, ByVal NewHeight As Integer) As Boolean
         Try

@@ -1,5 +1,3 @@
-Imports System.Runtime.InteropServices
-
 Namespace W7MPCL
     Public Class Shutdown
 
