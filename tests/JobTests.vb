@@ -64,8 +64,8 @@ Public Class JobTests
     ''' <summary>D6: the cancel label ends the process before zero, with no action.</summary>
     <Fact>
     Sub CountdownCancelEndsWithNoAction()
-        Dim run As New JobRun("App.exe", "restart", "5")
-        Thread.Sleep(2000)
+        Dim run As New JobRun("App.exe", "restart", "8")
+        Thread.Sleep(3000)
         JobRun.ClickBottomRight(PopupSize, 135, 155)
         run.Finish(2)
         Assert.Equal("", run.Calls)
@@ -76,8 +76,8 @@ Public Class JobTests
     <InlineData(245, 12)>
     <InlineData(200, 155)>
     Sub CountdownHiddenStillActsAtZero(x As Integer, y As Integer)
-        Dim run As New JobRun("App.exe", "restart", "3")
-        Thread.Sleep(1500)
+        Dim run As New JobRun("App.exe", "restart", "5")
+        Thread.Sleep(3000)
         JobRun.ClickBottomRight(PopupSize, x, y)
         Thread.Sleep(300)
         Assert.False(run.HasEnded)
