@@ -31,12 +31,11 @@ intptr_t SendMessageA(intptr_t hwnd, int msg, intptr_t wparam, intptr_t lparam)
     record("SendMessageA %#lx %#x %#lx %#lx", (long)hwnd, msg, (long)wparam, (long)lparam);
     return 0;
 }
-intptr_t FindWindowA(const char *className, const char *windowName)
+intptr_t FindWindow(const char *className, const char *windowName)
 {
     record("FindWindow %s %s", text(className), text(windowName));
     return 0;
 }
-intptr_t FindWindow(const char *className, const char *windowName) { return FindWindowA(className, windowName); }
 int MoveWindow(intptr_t hwnd, int x, int y, int width, int height, int repaint)
 {
     record("MoveWindow %#lx %d %d %d %d %d", (long)hwnd, x, y, width, height, repaint);
