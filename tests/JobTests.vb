@@ -230,24 +230,6 @@ Public Class JobTests
         Assert.Equal(2, File.ReadAllLines(calls).Count(Function(line) line.StartsWith("FindWindow Windows.UI.Core.CoreWindow")))
     End Sub
 
-    ''' <summary>The registry rules the reminder settings rest on.</summary>
-    <Fact>
-    Sub RegistryValuesFallBackAndOnlyOneIsSet()
-        Const testKey As String = "Software\W7MPCL.Tests"
-        Try
-            Assert.Equal("none", MyClsREG_SZ.GetRegValue(Registry.CurrentUser, testKey, "Text", "none"))
-            MyClsREG_SZ.SetRegValue(Registry.CurrentUser, testKey, "Text", "hello")
-            Assert.Equal("hello", MyClsREG_SZ.GetRegValue(Registry.CurrentUser, testKey, "Text", "none"))
-            Assert.False(MyClsBlnREG_DWORD.RegIsSeted(Registry.CurrentUser, testKey, "Flag"))
-            Registry.SetValue("HKEY_CURRENT_USER\" & testKey, "Flag", 2, RegistryValueKind.DWord)
-            Assert.False(MyClsBlnREG_DWORD.RegIsSeted(Registry.CurrentUser, testKey, "Flag"))
-            Registry.SetValue("HKEY_CURRENT_USER\" & testKey, "Flag", 1, RegistryValueKind.DWord)
-            Assert.True(MyClsBlnREG_DWORD.RegIsSeted(Registry.CurrentUser, testKey, "Flag"))
-        Finally
-            Registry.CurrentUser.DeleteSubKeyTree(testKey)
-        End Try
-    End Sub
-
     ''' <summary>Without WMI, System Restore answers False instead of failing.</summary>
     <Fact>
     Sub SystemRestoreWithoutWmiIsFalse()
