@@ -84,11 +84,8 @@ namespace LaunchTaskCommand
                 int hWnd = GetDesktopWindow();
                 SendMessageA((IntPtr)hWnd, WM_SYSCOMMAND, (IntPtr)SC_SCREENSAVE, (IntPtr)0);
             }
-            catch (Exception localException1)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(localException1);
-                var ex = localException1;
-                ProjectData.ClearProjectError();
             }
 
         }
@@ -105,7 +102,7 @@ namespace LaunchTaskCommand
             // WM_APPCOMMAND needs a real window whose unhandled message bubbles to the shell. A
             // hidden NativeWindow provides one without showing a form.
             msgHandler msg = new msgHandler();
-            SendMessageA(msg.Handle, WM_APPCOMMAND, msg.Handle, (IntPtr)APPCOMMAND_VOLUME_MUTE);
+            SendMessageA(msg.Handle, WM_APPCOMMAND, msg.Handle, APPCOMMAND_VOLUME_MUTE);
         }
 
         [DllImport("winmm.dll", EntryPoint = "mciSendStringA", SetLastError = true, CharSet = CharSet.Ansi, ExactSpelling = true, CallingConvention = CallingConvention.StdCall)]
@@ -155,12 +152,8 @@ namespace LaunchTaskCommand
                     return true;
                 }
             }
-            catch (Exception localExceptionting)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(localExceptionting);
-
-                ProjectData.ClearProjectError();
-
             }
 
             return false;

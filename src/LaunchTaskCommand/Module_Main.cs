@@ -103,19 +103,16 @@ namespace LaunchTaskCommand
                         // Failures are shown to the user instead of ending the process.
                         Process.Start(comArg[1]);
                     }
-                    catch (Exception localException1)
+                    catch (Exception ex)
                     {
-                        ProjectData.SetProjectError(localException1);
-                        var ex = localException1;
                         MessageBox.Show(ex.Message);
-                        ProjectData.ClearProjectError();
                     }
 
                 }
                 else if (Operators.CompareString(comLowerString, (EnumActionType.RemindText).ToString().ToLower(), false) == 0)
                 {
                     var fReminderPop = new frmReminderPopWindow(
-Conversions.ToInteger(comArg[1]), Module_Config.ReminderText, Module_Config.TurnoffTipSound ? "" : Module_Config.PlaySoundFile);
+                        Conversions.ToInteger(comArg[1]), Module_Config.ReminderText, Module_Config.TurnoffTipSound ? "" : Module_Config.PlaySoundFile);
                     fReminderPop.Show();
                     Application.Run();
                 }
@@ -133,7 +130,7 @@ Conversions.ToInteger(comArg[1]), Module_Config.ReminderText, Module_Config.Turn
                     }
 
                 }
-                else if (Operators.CompareString(comLowerString, (EnumActionType.LockSysDuration).ToString().ToLower(), false) == 0) //LockSys
+                else if (Operators.CompareString(comLowerString, (EnumActionType.LockSysDuration).ToString().ToLower(), false) == 0)
                 {
                     // The duration must be set before LockSystemAndShowForm, which reads it. A
                     // non-integer argument throws here.
