@@ -233,7 +233,7 @@ Public Class JobTests
     ''' <summary>Without WMI, System Restore answers False instead of failing.</summary>
     <Fact>
     Sub SystemRestoreWithoutWmiIsFalse()
-        Assert.False(SystemRestore.EnableSRForPartitoin(True, "C:\"))
+        Assert.False(SystemRestore.EnableSRForPartition(True, "C:\"))
         Assert.False(SystemRestore.CreateSystemPoint("before update"))
     End Sub
 

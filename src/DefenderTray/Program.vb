@@ -75,7 +75,7 @@ Module Program
                     If ElevationHelper.IsRunningAsAdministrator() Then
                         ' Restore points need protection on the system drive root, for example
                         ' "C:\"; if enabling it fails, no point is created.
-                        If Not EnableSRForPartitoin(True, GetPathRoot(Environment.SystemDirectory)) Then Exit Select
+                        If Not EnableSRForPartition(True, GetPathRoot(Environment.SystemDirectory)) Then Exit Select
                         CreateSystemPoint(args(1))
                     Else
                         ' Without admin rights, the same two arguments go to an elevated copy and

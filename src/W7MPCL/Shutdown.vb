@@ -96,7 +96,7 @@ Namespace W7MPCL
         ''' <summary>
         ''' WMI's SystemRestore methods answer 0 on success; a failure to reach WMI gives False.
         ''' </summary>
-        Public Shared Function EnableSRForPartitoin(ByVal enable As Boolean, ByVal drive As String) As Boolean
+        Public Shared Function EnableSRForPartition(ByVal enable As Boolean, ByVal drive As String) As Boolean
             Try
                 Dim restore As Object = GetObject(WmiSystemRestore)
                 Return If(enable, restore.Enable(drive), restore.Disable(drive)) = 0
