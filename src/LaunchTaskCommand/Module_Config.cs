@@ -110,16 +110,16 @@ namespace LaunchTaskCommand
         public static void OpenCDDoor()
         {
             // No return text is requested (length 0), so the empty buffer is never written.
-            string INTReturn = "";
-            string ss = "Set CDAudio Door Open";
-            mciSendString(ref ss, ref INTReturn, 0, 0);
+            string returnString = "";
+            string command = "Set CDAudio Door Open";
+            mciSendString(ref command, ref returnString, 0, 0);
         }
 
         public static void CloseCDDoor()
         {
-            string INTReturn = "";
-            string ss = "Set CDAudio Door Closed";
-            mciSendString(ref ss, ref INTReturn, 0, 0);
+            string returnString = "";
+            string command = "Set CDAudio Door Closed";
+            mciSendString(ref command, ref returnString, 0, 0);
         }
 
 
@@ -139,11 +139,11 @@ namespace LaunchTaskCommand
                 // Resolves the SystemRestore WMI class through a COM moniker. Creating a restore
                 // point needs administrator rights, which is why Main elevates first.
                 objWMI = RuntimeHelpers.GetObjectValue(Interaction.GetObject("WinMgmts:/root/default:SystemRestore", null));
-                var StackIndex = new[] { true, false, false };
+                var copyBack = new[] { true, false, false };
                 // 12 is the restore point type and 100 the event type passed to
                 // CreateRestorePoint.
                 var CreateRestorePointRET = NewLateBinding.LateGet(objWMI, null,"CreateRestorePoint",
-                    new object[] { RestorePointName, 12, 100 }, null, null, StackIndex);
+                    new object[] { RestorePointName, 12, 100 }, null, null, copyBack);
                 ret = Conversions.ToString(CreateRestorePointRET);
                 // WMI returns 0 on success. Any other code, or any exception, makes this return
                 // false.
