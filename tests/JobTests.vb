@@ -4,7 +4,7 @@ Imports W7MPCL
 Public Class JobTests
     Private Shared ReadOnly PopupSize As New Size(258, 175)
 
-    ''' <summary>D1-D4 and L1-L4: each one-word command makes its Windows call.</summary>
+    ''' <summary>Each one-word command makes its Windows call.</summary>
     <Theory>
     <InlineData("App.exe", "poweroff", "ExitWindowsEx 0x18 0")>
     <InlineData("App.exe", "exitwindows", "ExitWindowsEx 0x11 0")>
@@ -37,7 +37,7 @@ Public Class JobTests
         If expected.StartsWith("ExitWindowsEx") Then Assert.Contains("AdjustTokenPrivileges 0x2a0 count 1 luid 19 attributes 0x2", run.Calls)
     End Sub
 
-    ''' <summary>D6 and L5: at zero the countdown does what the same one-word command does.</summary>
+    ''' <summary>At zero the countdown does what the same one-word command does.</summary>
     <Theory>
     <InlineData("App.exe", "poweroff")>
     <InlineData("App.exe", "exitwindows")>
@@ -61,7 +61,7 @@ Public Class JobTests
         Assert.Equal(now.Calls, counted.Calls)
     End Sub
 
-    ''' <summary>D6: the cancel label ends the process before zero, with no action.</summary>
+    ''' <summary>The cancel label ends the process before zero, with no action.</summary>
     <Fact>
     Sub CountdownCancelEndsWithNoAction()
         Dim run As New JobRun("App.exe", "restart", "8")
@@ -71,7 +71,7 @@ Public Class JobTests
         Assert.Equal("", run.Calls)
     End Sub
 
-    ''' <summary>D6: the close button and the "I know" label hide the popup; the action still comes.</summary>
+    ''' <summary>The countdown's close button and the "I know" label hide the popup; the action still comes.</summary>
     <Theory>
     <InlineData(245, 12)>
     <InlineData(200, 155)>
@@ -85,7 +85,7 @@ Public Class JobTests
         Assert.Contains("ExitWindowsEx 0x12 0", run.Calls)
     End Sub
 
-    ''' <summary>D5: the tray icon with its tooltip and menu, kept up by the program's message loop.</summary>
+    ''' <summary>The tray icon with its tooltip and menu, kept up by the program's message loop.</summary>
     <Fact>
     Sub TrayShowsIconAndMenu()
         Dim run As New JobRun("App.exe", "showdesktop")
@@ -102,7 +102,7 @@ Public Class JobTests
         End Try
     End Sub
 
-    ''' <summary>D7 and L6: the path is started with its shell handler.</summary>
+    ''' <summary>The path is started with its shell handler.</summary>
     <Theory>
     <InlineData("App.exe", "programopen")>
     <InlineData("App.exe", "programopenother")>
@@ -118,7 +118,7 @@ Public Class JobTests
         Assert.True(SpinWait.SpinUntil(Function() File.Exists(marker), 5000))
     End Sub
 
-    ''' <summary>D8: the command line runs.</summary>
+    ''' <summary>The usekeyboard command line runs.</summary>
     <Fact>
     Sub UseKeyboardRunsTheCommandLine()
         Dim marker As String = Path.GetTempFileName()
@@ -128,7 +128,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' D9: root is administrator, so the restore point is made at once; Mono's empty system
+    ''' Root is administrator, so the restore point is made at once; Mono's empty system
     ''' folder stops it at the system drive's root, before WMI.
     ''' </summary>
     <Fact>
@@ -137,7 +137,7 @@ Public Class JobTests
         Assert.Contains("GetPathRoot", run.Errors)
     End Sub
 
-    ''' <summary>L8: as administrator the point is asked of WMI, which Mono lacks: no relaunch, no error.</summary>
+    ''' <summary>As administrator the point is asked of WMI, which Mono lacks: no relaunch, no error.</summary>
     <Fact>
     Sub MakeSystemPointAsAdministratorEndsQuietly()
         Dim run As JobRun = New JobRun("LaunchTaskCommand.exe", "makesystempoint", "before update").Finish(10)
@@ -145,7 +145,7 @@ Public Class JobTests
         Assert.Equal("", run.Errors.Replace("Could not set X locale modifiers", "").Trim())
     End Sub
 
-    ''' <summary>D10: the computer's shutdown is scheduled N seconds ahead.</summary>
+    ''' <summary>The computer's shutdown is scheduled N seconds ahead.</summary>
     <Fact>
     Sub DelayTimerSchedulesTheShutdown()
         Dim run As JobRun = New JobRun("App.exe", "setshutdowncomputerdelaytimer", "45").Finish()
@@ -154,7 +154,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' D11: the reminder closes itself and ends the process; it plays the given file, the
+    ''' The msgbox reminder closes itself and ends the process; it plays the given file, the
     ''' built-in silent CLOCK_CH where that file is missing, and nothing for an empty argument.
     ''' </summary>
     <Theory>
@@ -173,7 +173,7 @@ Public Class JobTests
         End Select
     End Sub
 
-    ''' <summary>L7: the reminder plays the stored sound file unless TurnoffTipSound is set.</summary>
+    ''' <summary>The remindtext reminder plays the stored sound file unless TurnoffTipSound is set.</summary>
     <Theory>
     <InlineData(0, True)>
     <InlineData(1, False)>
@@ -195,7 +195,7 @@ Public Class JobTests
         End Try
     End Sub
 
-    ''' <summary>L9: the workstation is locked and the form ends the process after N seconds.</summary>
+    ''' <summary>The workstation is locked and the form ends the process after N seconds.</summary>
     <Fact>
     Sub LockSysDurationLocksThenEnds()
         Dim run As JobRun = New JobRun("LaunchTaskCommand.exe", "locksysduration", "1").Finish(10)
@@ -216,7 +216,7 @@ Public Class JobTests
         Assert.Equal("", run.Calls)
     End Sub
 
-    ''' <summary>P1: with no Start screen window found, both calls answer True.</summary>
+    ''' <summary>With no Start screen window found, both calls answer True.</summary>
     <Fact>
     Sub StartScreenSizeIsTrueWithNoWindow()
         Dim calls As String = Path.GetTempFileName()
